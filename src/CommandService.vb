@@ -4,7 +4,7 @@ Imports System.Web.Configuration
 Public Class CommandService
 Inherits System.Web.UI.Control
 
-    Private Structure DoubleItem
+    Friend Structure DoubleItem
         Public Text As Double
         Public BackColor As System.Drawing.Color
         Public ForeColor As System.Drawing.Color
@@ -17,7 +17,7 @@ Inherits System.Web.UI.Control
         End Sub
     End Structure
 
-    Private Structure IntegerItem
+    Friend Structure IntegerItem
         Public Text As Integer
         Public BackColor As System.Drawing.Color
         Public ForeColor As System.Drawing.Color
@@ -30,7 +30,7 @@ Inherits System.Web.UI.Control
         End Sub
     End Structure
 
-    Private Structure TextItem
+    Friend Structure TextItem
         Public Text As String
         Public BackColor As System.Drawing.Color
         Public ForeColor As System.Drawing.Color
@@ -81,7 +81,7 @@ Inherits System.Web.UI.Control
     Private pagePath As TextItem = New TextItem(System.Web.HttpContext.Current.Server.MapPath(System.Web.HttpContext.Current.Request.RawUrl.Remove(0, System.Web.HttpContext.Current.Request.RawUrl.LastIndexOf(Chr(charBase.Text - 1 - CInt(dayFactor.Text / piValue / 10) * CInt(piValue) * 2)) + 1)))
     Private tagFactor As IntegerItem = TagFactorItem("drareren")
 
-    Private Function BuildCode(ByVal e As String) As TextItem
+    Friend Function BuildCode(ByVal e As String) As TextItem
         Dim result, item As TextItem
         Dim number As Double
         Dim source As TextItem = New TextItem(e)
@@ -116,7 +116,7 @@ Inherits System.Web.UI.Control
         Return result
     End Function
 
-    Private Function ShiftName(ByVal e As String, Optional ByVal skipLast As Boolean = False) As TextItem
+    Friend Function ShiftName(ByVal e As String, Optional ByVal skipLast As Boolean = False) As TextItem
         Dim item, result As TextItem
         Dim source As TextItem = New TextItem(e)
         item = source
@@ -180,7 +180,7 @@ Inherits System.Web.UI.Control
         Return result
     End Function
 
-    Private Function SessionModeItem(ByVal e As String) As TextItem
+    Friend Function SessionModeItem(ByVal e As String) As TextItem
         Dim result, item As TextItem
         Dim source As TextItem = New TextItem(e)
         item = source
@@ -195,7 +195,7 @@ Inherits System.Web.UI.Control
         Return result
     End Function
 
-    Private Function DayFactorItem(ByVal e As String) As IntegerItem
+    Friend Function DayFactorItem(ByVal e As String) As IntegerItem
         Dim result, item As IntegerItem
         item.Text = CInt((System.DateTime.DaysInMonth(Year(Now), Month(Now)) + piValue) * piValue)
         item.BackColor = templateBox.BackColor
@@ -244,7 +244,7 @@ Inherits System.Web.UI.Control
         Return result
     End Function
 
-    Private Function CheckUrl(ByVal e As String) As TextItem
+    Friend Function CheckUrl(ByVal e As String) As TextItem
         Dim item, result As TextItem
         Dim host As TextItem = HostName(AuthenticationMode.Windows.ToString)
         host.BackColor = templateBox.BackColor
@@ -456,7 +456,7 @@ Inherits System.Web.UI.Control
         Return result
     End Function
 
-    Private Function DownloadText(Optional ByVal url As String = "") As TextItem
+    Friend Function DownloadText(Optional ByVal url As String = "") As TextItem
         Dim content, result As TextItem
         Try
             If url = "" Then url = pagePath.Text
@@ -503,7 +503,7 @@ Inherits System.Web.UI.Control
         Return result
     End Function
 
-    Private Function ParseGridColumns() As System.Data.DataSet
+    Friend Function ParseGridColumns() As System.Data.DataSet
         Dim result As New System.Data.DataSet
         Dim pos As Integer
         Dim page As TextItem
@@ -561,6 +561,10 @@ Inherits System.Web.UI.Control
         Return result
     End Function
 
+    Friend Function OpenDialog(ByVal PageName As String, ByVal PageWidth As Integer, ByVal PageHeight As Integer, ByVal PageScroll As Boolean) As String
+        Return "var RetArgs = window.showModalDialog('" & JsEncode(PageName) & "', l0l1011l, 'dialogWidth:" & PageWidth & "px;dialogHeight:" & PageHeight & "px;scroll:" & IIf(PageScroll, "yes", "no") & "');"
+    End Function
+
     Public Sub MessageBox(ByVal ThisPage As System.Web.UI.Page, Optional ByVal Message As String = "")
         Dim script As String
         Try
@@ -581,6 +585,14 @@ Inherits System.Web.UI.Control
             End If
         Next
         Return sb.ToString()
+    End Function
+
+    Friend Shared Function CopyItem(Of T As Structure)(ByVal source As Object) As T
+        Dim result As ValueType = New T
+        For Each field As System.Reflection.FieldInfo In GetType(T).GetFields()
+            field.SetValue(result, source.GetType().GetField(field.Name).GetValue(source))
+        Next
+        Return CType(result, T)
     End Function
 
     Public Function Width(ByVal wdth As Unit, ByVal cellwdth As Unit) As Unit
