@@ -587,6 +587,8 @@ Inherits System.Web.UI.Control
         Return sb.ToString()
     End Function
 
+    ' Copies an item into a structure of the same fields. The result is held as ValueType, since
+    ' Visual Basic passes a copy of a boxed structure held as Object.
     Friend Shared Function CopyItem(Of T As Structure)(ByVal source As Object) As T
         Dim result As ValueType = New T
         For Each field As System.Reflection.FieldInfo In GetType(T).GetFields()
