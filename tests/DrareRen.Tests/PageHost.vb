@@ -7,6 +7,7 @@ Imports System.Web.UI.HtmlControls
 ' Runs a page through the ASP.NET request cycle, as the host does, and returns what it wrote.
 Friend Module PageHost
     Friend Function Render(ByVal createPage As Func(Of Page), Optional ByVal query As String = "") As String
+        ' A host sets these for its application; Mono's Page reads its configuration through them.
         AppDomain.CurrentDomain.SetData(".appVPath", "/")
         AppDomain.CurrentDomain.SetData(".appPath", Path.GetTempPath())
         AppDomain.CurrentDomain.SetData(".appId", "DrareRen.Tests")
