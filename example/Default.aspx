@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="DrareRen.DefaultPage" %>
+<%@ Page Inherits="DrareRen.DefaultPage" %>
 <%@ Register TagPrefix="drr" Namespace="DrareRen" Assembly="DrareRen" %>
 <html>
 <head>

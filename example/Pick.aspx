@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="DrareRen.PickPage" %>
+<%@ Page Inherits="DrareRen.PickPage" %>
 <html>
 <head>
     <title>Pick</title>

@@ -1,4 +1,4 @@
-<%@ Page Language="C#" Inherits="DrareRen.DatePickerObject" %>
+<%@ Page Inherits="DrareRen.DatePickerObject" %>
 <html>
 <head>
     <title>Date</title>

@@ -63,6 +63,17 @@ Public Class CommandTests
         Assert.Contains("alert(""Row 2 saved, say \u0027\u0027hi\u0027\u0027"");", html)
     End Sub
 
+    <Fact>
+    Public Sub ValueChangedReturnsTheValueAndItsTextOrTheValueTwice()
+        Dim html As String = RenderGrid(Sub(page)
+                                            page.Response.Write(New CommandService().ValueChanged("2", "Rome"))
+                                            page.Response.Write(New CommandService().ValueChanged("3"))
+                                        End Sub)
+
+        Assert.Contains("var RetArgs = new Array('2', 'Rome');window.returnValue = RetArgs; window.close();", html)
+        Assert.Contains("var RetArgs = new Array('3', '3');window.returnValue = RetArgs; window.close();", html)
+    End Sub
+
     ' Builds the calendar as the host does from DatePickerObject.aspx.
     Private Class PickerPage
         Inherits DatePickerObject
