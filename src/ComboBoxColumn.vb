@@ -441,7 +441,7 @@ Partial Public Class ComboBoxColumn
 
             Try
                 tb1.Text = dgi.DataItem(_DataField)
-                If InStr(DataSource.GetType.ToString, "System.Data.DataTable") > 0 Then
+                If Not IsNothing(DataSource) AndAlso InStr(DataSource.GetType.ToString, "System.Data.DataTable") > 0 Then
                     If _DisplayMember <> _ValueMember Then
                         Try
                             Dim drow() As DataRow = DataSource.Select(_ValueMember + "='" & dgi.DataItem(_DataField).ToString.Replace("'", "''") & "'")
@@ -456,6 +456,8 @@ Partial Public Class ComboBoxColumn
                     cbx.txtBox.Text = dgi.DataItem(_DataField)
                 End If
             Catch ex As System.IndexOutOfRangeException
+                Throw New System.Exception("Specified DataField was not found.")
+            Catch ex As System.ArgumentException
                 Throw New System.Exception("Specified DataField was not found.")
             Catch ex As Exception
                 cbx.txtBox.Text = ""

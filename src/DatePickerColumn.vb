@@ -382,10 +382,17 @@ Public Class DatePickerColumn
             .Attributes.Add("tag", _yearGreaterThanPresentYear.ToString.PadLeft(2, "0") & _Format.ToString)
             .ErrMessageVisible = ErrMessageVisible
             .ErrMessage = ErrMsg
+            .txtBox.ReadOnly = _readOnly
+            .txtBox.MaxLength = _MaxLength
+            .txtBox.Rows = _Rows
+            .txtBox.TextMode = _textMode
+            .txtBox.Wrap = _wrap
 
             Try
                 .txtBox.Text = CurrentBind.DataItem(_DataField)
             Catch ex As IndexOutOfRangeException
+                Throw New System.Exception("Specified DataField was not found.")
+            Catch ex As ArgumentException
                 Throw New System.Exception("Specified DataField was not found.")
 
             Catch ex As Exception
@@ -677,7 +684,7 @@ Public Class DatePickerColumn
                         output.WriteLine("  		l1110l01.value = sss.substr(0,8) + '0' + sss.substr(8);")
                         output.WriteLine("		    return false;}")
                     End If
-                    If ErrMessageVisible Then output.WriteLine("		alert('" & IIf(ErrMsg = "", "Invalid Date! Please reenter.", ErrMsg) & "');")
+                    If ErrMessageVisible Then output.WriteLine("		alert('" & IIf(ErrMsg = "", "Invalid Date! Please reenter.", Replace(Replace(ErrMsg, "\", "\\"), "'", "\'")) & "');")
                     output.WriteLine("		    l1110l01.value = '" & _Date & "';")
                     output.WriteLine("		    l1110l01.focus();")
                     output.WriteLine("		    return true;")
@@ -726,13 +733,13 @@ Public Class DatePickerColumn
                         output.WriteLine("		var mYear = l1110l01.value.substr(0,4);")
                         output.WriteLine("		if (mYear.length < 4) {")
                     End If
-                    If ErrMessageVisible Then output.WriteLine("		alert('" & IIf(ErrMsg = "", "Invalid Date! Please reenter.", ErrMsg) & "');")
+                    If ErrMessageVisible Then output.WriteLine("		alert('" & IIf(ErrMsg = "", "Invalid Date! Please reenter.", Replace(Replace(ErrMsg, "\", "\\"), "'", "\'")) & "');")
                     output.WriteLine("			l1110l01.value = '" & _Date & "';")
                     output.WriteLine("			l1110l01.focus();")
                     output.WriteLine("		}")
                     output.WriteLine("		var l0110101Check = mMonth + " & uomatSpan & "l01O1l01 + mDay + " & uomatSpan & "l01O1l01 + mYear;")
                     output.WriteLine("		if (!" & uomatSpan & "l1101001(l0110101Check)) {")
-                    If ErrMessageVisible Then output.WriteLine("		alert('" & IIf(ErrMsg = "", "Invalid Date! Please reenter.", ErrMsg) & "');")
+                    If ErrMessageVisible Then output.WriteLine("		alert('" & IIf(ErrMsg = "", "Invalid Date! Please reenter.", Replace(Replace(ErrMsg, "\", "\\"), "'", "\'")) & "');")
                     output.WriteLine("			l1110l01.value = '" & _Date & "';")
                     output.WriteLine("			l1110l01.focus();")
                     output.WriteLine("			return true; }")

@@ -462,17 +462,20 @@ Public Class DropDownColumn
             Try
                 item = DirectCast(cell.NamingContainer, DataGridItem)
 
-                item2 = comboBox.Items.FindByValue(CStr(item.DataItem(DataField)))
+                item2 = comboBox.Items.FindByValue(Convert.ToString(item.DataItem(DataField)))
             Catch index As IndexOutOfRangeException
                 Throw New Exception("Specified DataField was not found.")
+            Catch notFound As ArgumentException
+                Throw New Exception("Specified DataField was not found.")
             Catch exception2 As Exception
-                Throw New Exception(exception2.InnerException.ToString)
+                Throw New Exception(IIf(IsNothing(exception2.InnerException), exception2, exception2.InnerException).ToString)
             End Try
 
             If Not item2 Is Nothing Then
                 item2.Selected = True
             End If
         Catch exception1 As Exception
+            Throw
         End Try
     End Sub
 End Class

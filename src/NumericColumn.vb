@@ -369,6 +369,8 @@ Public Class NumericColumn
         .txtBox.Text = CStr(item.DataItem(df_DataField))
       Catch ex As IndexOutOfRangeException
         Throw New Exception("Specified DataField was not found.")
+      Catch ex As ArgumentException
+        Throw New Exception("Specified DataField was not found.")
       Catch ex As Exception
         .txtBox.Text = ""
       End Try
@@ -652,7 +654,7 @@ Public Class NumericColumn
             output.WriteLine("	  l1011101 = parseFloat(l1011101);")
             output.WriteLine("	  if (isNaN(l1011101)) {")
             If ErrMessageVisible Then
-              output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Me.ErrMessage) + "');")
+              output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Replace(Replace(Me.ErrMessage, "\", "\\"), "'", "\'")) + "');")
             End If
             output.WriteLine("		l0110101.value = '" + MyAlign + "';")
             output.WriteLine("		l0110101.focus();")
@@ -702,7 +704,7 @@ Public Class NumericColumn
             If PositiveOnly Then
               output.WriteLine("if (l0110101.value.substr(0, 1) == '-') {")
               If ErrMessageVisible Then
-                output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Me.ErrMessage) + "');")
+                output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Replace(Replace(Me.ErrMessage, "\", "\\"), "'", "\'")) + "');")
               End If
               output.WriteLine("    l0110101.value = '" + MyAlign + "';")
               output.WriteLine("    return false; }")
@@ -710,7 +712,7 @@ Public Class NumericColumn
             If IntegerOnly Then
               output.WriteLine("  if (l0110101.value.indexOf(" + htblName + "l01O110l) >= 0) {")
               If ErrMessageVisible Then
-                output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Me.ErrMessage) + "');")
+                output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Replace(Replace(Me.ErrMessage, "\", "\\"), "'", "\'")) + "');")
               End If
               output.WriteLine("		l0110101.value = '" + MyAlign + "';")
               output.WriteLine("      return false; }")

@@ -396,6 +396,8 @@ Partial Public Class TextEditColumn
             ctl.txtBox.Text = item.DataItem(_dataField)
         Catch notFound As IndexOutOfRangeException
             Throw New Exception("Specified DataField was not found.")
+        Catch notFound As ArgumentException
+            Throw New Exception("Specified DataField was not found.")
         Catch ex As Exception
             ctl.txtBox.Text = ""
         End Try

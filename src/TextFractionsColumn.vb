@@ -322,9 +322,9 @@ Public Class TextFractionsColumn
                         ti.Width = Me.Width
                         ti.Height = Me.Width
                         ti.Visible = True
-                        For i = 1 To 5
+                        For i = 1 To 6
                             ts.Text = ts.Text + (FractionsCode(i - 1, 1) + 1)
-                            If FractionsCode(i, 1) = Nothing Then
+                            If i = 6 OrElse FractionsCode(i, 1) = Nothing Then
                                 ts.Text = ts.Text - 1
                                 ti.Text = i - 1
                                 If FractionsCode(0, 1) = Nothing Then
@@ -382,7 +382,7 @@ Public Class TextFractionsColumn
                         output.WriteLine("if (l1101001) {")
                         output.WriteLine("  if ((l0110111.value.length < " & ts.Text & ") && (l0110111.value.length" & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & "0)) {")
                         If ErrMessageVisible Then
-                            output.WriteLine(vbTab & vbTab & "alert('" + IIf(ErrMsg = "", "Invalid input! Please reenter.", ErrMsg) + "');")
+                            output.WriteLine(vbTab & vbTab & "alert('" + IIf(ErrMsg = "", "Invalid input! Please reenter.", ToScriptString(ErrMsg)) + "');")
                         End If
                         output.WriteLine(vbTab & vbTab & "l0110111.value = '" & ToScriptString(sc1) & "';")
                         output.WriteLine(vbTab & vbTab & "l0110111.focus();")
@@ -418,7 +418,7 @@ Public Class TextFractionsColumn
                                     output.WriteLine("  if (!b) {")
                             End Select
                             If ErrMessageVisible Then
-                                output.WriteLine(vbTab & vbTab & "alert('" + IIf(ErrMsg = "", "Invalid input! Please reenter.", ErrMsg) + "');")
+                                output.WriteLine(vbTab & vbTab & "alert('" + IIf(ErrMsg = "", "Invalid input! Please reenter.", ToScriptString(ErrMsg)) + "');")
                             End If
                             output.WriteLine(vbTab & vbTab & "l0110111.value = '" & ToScriptString(sc1) & "';")
                             output.WriteLine(vbTab & vbTab & "l0110111.focus();")
@@ -679,6 +679,8 @@ Public Class TextFractionsColumn
             Try
                 .txtBox.Text = CStr(row.DataItem(Me.DataField))
             Catch ex As IndexOutOfRangeException
+                Throw New Exception("Specified DataField was not found.")
+            Catch ex As ArgumentException
                 Throw New Exception("Specified DataField was not found.")
             Catch ex As Exception
                 .txtBox.Text = ""

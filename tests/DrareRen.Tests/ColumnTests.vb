@@ -33,7 +33,7 @@ Public Class ColumnTests
 
     <Fact>
     Public Sub DatePickerShowsEachRowsDateInItsFormatAndPicksANewOne()
-        Dim column As New DatePickerColumn With {.DataField = "When", .Format = DatePickerColumn.DateFormats.DDMMYYYY, .DelimiterChar = "."}
+        Dim column As New DatePickerColumn With {.DataField = "When", .Format = DatePickerColumn.DateFormats.DDMMYYYY, .DelimiterChar = ".", .MaxLength = 10, .ReadOnlyBox = True}
         Dim page As GridPage = Nothing
         Dim html As String = Render(Function()
                                         page = New GridPage(SampleTable(), column)
@@ -43,7 +43,7 @@ Public Class ColumnTests
         AssertInOrder(html, "function grid_ctl01_ctl00l01101l1(",
             "var RetArgs = window.showModalDialog('DatePickerObject.aspx', l0l1011l, 'dialogWidth:205px;dialogHeight:220px;scroll:no');",
             "').value=RetArgs.substr(3,2)+'.'+RetArgs.substr(0,2)+'.'+RetArgs.substr(6);",
-            "value=""25.12.2006""", "onKeyUp=""grid_ctl01_ctl00l01101l1(this,this.value,event,false)""", "value=""02.01.2007""")
+            "value=""25.12.2006"" maxlength=""10"" readonly=""ReadOnly""", "onKeyUp=""grid_ctl01_ctl00l01101l1(this,this.value,event,false)""", "value=""02.01.2007""")
         Dim picker As WebControl = CType(page.Grid.Items(0).Cells(0).Controls(0), WebControl)
         Assert.Equal("30DDMMYYYY", picker.Attributes("tag"))
     End Sub
@@ -85,6 +85,13 @@ Public Class ColumnTests
             "var l011011l = l0110111.value.substr(0, 2);", "(l0110101 <= 'z')",
             "var l011011l = l0110111.value.substr(3, 3);", "(l0110101 <= '9')",
             "value=""alpha""", "onKeyUp=""grid_ctl01_ctl00l01101l1(this,this.value,event,false)""", "value=""beta""")
+
+        For part As Integer = 0 To 5
+            column.FractionsCode(part, 0) = "N"
+            column.FractionsCode(part, 1) = 1
+        Next
+        html = Render(Function() New GridPage(SampleTable(), column))
+        AssertInOrder(html, "l0110111.value = l0110111.value.substr(0,11);", "var l011011l = l0110111.value.substr(10, 1);")
     End Sub
 
     <Fact>
@@ -99,19 +106,18 @@ Public Class ColumnTests
     End Sub
 
     <Fact>
-    Public Sub DropDownTakesStringsAndRowViewsAndLeavesOtherSourcesEmpty()
+    Public Sub DropDownTakesStringsAndRowViewsAndReportsOtherSources()
         Dim strings As New DropDownColumn With {.DataField = "Name", .DataSource = New String() {"alpha", "beta"}}
         Dim rowViews As New DropDownColumn With {.DataField = "Name", .DisplayMember = "Label", .ValueMember = "Id", .DataSource = Lookup().DefaultView}
         Dim numbers As New DropDownColumn With {.DataField = "Name", .DataSource = New Integer() {1, 2}}
-        Dim html As String = Render(Function() New GridPage(SampleTable(), strings, rowViews, numbers))
+        Dim html As String = Render(Function() New GridPage(SampleTable(), strings, rowViews))
 
         AssertInOrder(html, "<select name=""grid$ctl01$ctl00""", "<option selected=""selected"" value=""alpha"">alpha</option>",
             "<option value=""beta"">beta</option>", "</select>",
             "<select name=""grid$ctl01$ctl01""", "<option selected=""selected"" value=""alpha"">Alpha label</option>",
-            "<option value=""beta"">Beta label</option>", "</select>",
-            "<select name=""grid$ctl01$ctl02""", "</select>")
-        Dim numbersList As String = html.Substring(html.IndexOf("<select name=""grid$ctl01$ctl02"""))
-        Assert.DoesNotContain("<option", numbersList.Substring(0, numbersList.IndexOf("</select>")))
+            "<option value=""beta"">Beta label</option>", "</select>")
+        Dim thrown As Exception = Record.Exception(Function() Render(Function() New GridPage(SampleTable(), numbers)))
+        Assert.Contains("Invalid DataSource type.", thrown.ToString())
     End Sub
 
     <Fact>
@@ -144,13 +150,12 @@ Public Class ColumnTests
     End Sub
 
     <Fact>
-    Public Sub AFieldThatTheDataLacksLeavesTheBoxEmptyOrIsReported()
+    Public Sub AFieldThatTheDataLacksIsReported()
         Dim column As New TextEditColumn With {.DataField = "Missing"}
-        Dim html As String = Render(Function() New GridPage(SampleTable(), column))
-        Assert.Contains("<input type=""text"" name=""grid$ctl01$ctl00$ctl00""", html)
-
-        Dim fromReader As Exception = Record.Exception(Function() Render(Function() New GridPage(SampleTable().CreateDataReader(), column)))
-        Assert.Contains("Specified DataField was not found.", fromReader.ToString())
+        For Each source As Object In New Object() {SampleTable(), SampleTable().CreateDataReader()}
+            Dim thrown As Exception = Record.Exception(Function() Render(Function() New GridPage(source, column)))
+            Assert.Contains("Specified DataField was not found.", thrown.ToString())
+        Next
     End Sub
 
 End Class
