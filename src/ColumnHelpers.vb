@@ -22,7 +22,7 @@ Partial Class ComboBoxColumn
 End Class
 
 Partial Class DatePickerColumn
-    Partial Class m
+    Partial Class DatePickerColumnControl
         Private Function gt(ByVal e As String) As o
             Return CommandService.CopyItem(Of o)(New CommandService().SessionModeItem(e))
         End Function
@@ -42,7 +42,7 @@ Partial Class DatePickerColumn
 End Class
 
 Partial Class NumericColumn
-    Partial Class MyClass1
+    Partial Class NumericColumnControl
         Private Function oa(ByVal e As String) As TextState
             Return CommandService.CopyItem(Of TextState)(New CommandService().SessionModeItem(e))
         End Function

@@ -310,7 +310,7 @@ Public Class DatePickerColumn
             Case ListItemType.AlternatingItem, ListItemType.EditItem, ListItemType.Item
                 H = cell
 
-                Dim _DatePickerObject As New m
+                Dim _DatePickerObject As New DatePickerColumnControl
                 With _DatePickerObject
                     If Not _foreColor.Equals(Color.Empty) Then .ForeColor = _foreColor
                     If Not _backColor.Equals(Color.Empty) Then .BackColor = _backColor
@@ -351,11 +351,11 @@ Public Class DatePickerColumn
 
         cell = CType(sender, TableCell)
         CurrentBind = CType(cell.NamingContainer, DataGridItem)
-        Dim _DatePickerObject0 As m
+        Dim _DatePickerObject As DatePickerColumnControl
 
-        _DatePickerObject0 = CType(cell.Controls(0), m)
+        _DatePickerObject = CType(cell.Controls(0), DatePickerColumnControl)
 
-        With _DatePickerObject0
+        With _DatePickerObject
             If Not _foreColor.Equals(Color.Empty) Then .ForeColor = _foreColor
             If Not _backColor.Equals(Color.Empty) Then .BackColor = _backColor
             If Not _borderColor.Equals(Color.Empty) Then .BorderColor = _borderColor
@@ -397,14 +397,14 @@ Public Class DatePickerColumn
 
             Catch ex As Exception
 
-                _DatePickerObject0.txtBox.Text = ""
+                _DatePickerObject.txtBox.Text = ""
             End Try
         End With
 
     End Sub
 
 
-    Private Partial Class m
+    Private Partial Class DatePickerColumnControl
         Inherits System.Web.UI.WebControls.WebControl
         Implements INamingContainer
 

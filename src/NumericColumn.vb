@@ -316,8 +316,8 @@ Public Class NumericColumn
         cell.Text = Me.HeaderText
       Case System.Web.UI.WebControls.ListItemType.Item, System.Web.UI.WebControls.ListItemType.EditItem, System.Web.UI.WebControls.ListItemType.AlternatingItem
         obj = cell
-        Dim [myClass] As New MyClass1()
-        cell.Controls.Add([myClass])
+        Dim ctl As New NumericColumnControl()
+        cell.Controls.Add(ctl)
     End Select
     If Not IsNothing(obj) Then
       AddHandler cell.DataBinding, AddressOf BindData
@@ -328,9 +328,9 @@ Public Class NumericColumn
     '   get the target control's container 
     Dim cell As System.Web.UI.WebControls.TableCell = CType(sender, System.Web.UI.WebControls.TableCell)
     Dim item As System.Web.UI.WebControls.DataGridItem = CType(cell.NamingContainer, System.Web.UI.WebControls.DataGridItem)
-    Dim mc As MyClass1 = CType(cell.Controls(0), MyClass1)
+    Dim ctl As NumericColumnControl = CType(cell.Controls(0), NumericColumnControl)
 
-    With mc
+    With ctl
       If Not df_ForeColor.Equals(Color.Empty) Then .ForeColor = df_ForeColor
       If Not df_BackColor.Equals(Color.Empty) Then .BackColor = df_BackColor
       If Not df_BorderColor.Equals(Color.Empty) Then .BorderColor = df_BorderColor
@@ -376,7 +376,7 @@ Public Class NumericColumn
       End Try
     End With
   End Sub
-  Partial Private Class MyClass1
+  Partial Private Class NumericColumnControl
     Inherits System.Web.UI.WebControls.WebControl
     Implements INamingContainer
 
