@@ -345,12 +345,12 @@ Partial Public Class ComboBoxColumn
 
     Public Overrides Sub InitializeCell(ByVal cell As Web.UI.WebControls.TableCell, ByVal columnIndex As Integer, ByVal itemType As Web.UI.WebControls.ListItemType)
         MyBase.InitializeCell(cell, columnIndex, itemType)
-        Dim isDataBinding As Object = Nothing
+        Dim boundCell As Object = Nothing
         Select Case itemType
             Case ListItemType.Header
                 cell.Text = HeaderText
             Case ListItemType.Item, ListItemType.AlternatingItem, ListItemType.EditItem
-                isDataBinding = cell
+                boundCell = cell
                 Dim ComboBox1 As New cbBox
                 Dim TextBox1 As New System.Web.UI.WebControls.TextBox
                 With TextBox1
@@ -393,7 +393,7 @@ Partial Public Class ComboBoxColumn
                 cell.Controls.Add(TextBox1)
         End Select
 
-        If Not IsNothing(isDataBinding) Then
+        If Not IsNothing(boundCell) Then
             AddHandler cell.DataBinding, AddressOf cell_DataBinding
         End If
     End Sub

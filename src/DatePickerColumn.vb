@@ -26,7 +26,7 @@ Public Class DatePickerColumn
     Dim _MaxLength As Integer = 0        'property: maxlength    Type: Integer
     Dim _Rows As Integer = 0             'property: rows         Type: Integer
     Dim _textMode As TextBoxMode = TextBoxMode.SingleLine     'property: textmode     Type: TextBoxMode
-    Dim _TooolTip As String = String.Empty   ' property: tooltip    Type: String
+    Dim _toolTip As String = String.Empty   ' property: tooltip    Type: String
     Dim _width As Unit = Unit.Empty
     Dim _enabled As Boolean = True       'property: enabled      Type: Boolean
     Dim _readOnly As Boolean = False     'property: readonly     Type: Boolean
@@ -139,10 +139,10 @@ Public Class DatePickerColumn
     End Property
     Public Property ToolTip() As String
         Get
-            Return _TooolTip
+            Return _toolTip
         End Get
         Set(ByVal Value As String)
-            _TooolTip = Value
+            _toolTip = Value
         End Set
     End Property
     Public Property Width() As Unit
@@ -302,13 +302,13 @@ Public Class DatePickerColumn
     Public Overrides Sub InitializeCell(ByVal cell As TableCell, ByVal columnIndex As Integer, ByVal itemType As ListItemType)
         MyBase.InitializeCell(cell, columnIndex, itemType)
 
-        Dim H As Object = Nothing
+        Dim boundCell As Object = Nothing
         Select Case itemType
             Case ListItemType.Header
                 'display column name as header 
                 cell.Text = Me.HeaderText
             Case ListItemType.AlternatingItem, ListItemType.EditItem, ListItemType.Item
-                H = cell
+                boundCell = cell
 
                 Dim _DatePickerObject As New DatePickerColumnControl
                 With _DatePickerObject
@@ -316,12 +316,12 @@ Public Class DatePickerColumn
                     If Not _backColor.Equals(Color.Empty) Then .BackColor = _backColor
                     If Not _borderColor.Equals(Color.Empty) Then .BorderColor = _borderColor
                     .BorderStyle = _borderStyle
-                    Dim b As New CommandService
-                    .Height = b.Heignt(_Height, Unit.Point(15))
-                    .Width = b.Width(_width, Unit.Point(100))
+                    Dim service As New CommandService
+                    .Height = service.Heignt(_Height, Unit.Point(15))
+                    .Width = service.Width(_width, Unit.Point(100))
                     .ButtonWidth = _ButtonWidth
                     .yearGreaterThanPresentYear = _yearGreaterThanPresentYear
-                    .ToolTip = _TooolTip
+                    .ToolTip = _toolTip
                     .Enabled = _enabled
                     .Visible = _visible
 
@@ -339,7 +339,7 @@ Public Class DatePickerColumn
                 cell.Controls.Add(_DatePickerObject)
         End Select
 
-        If Not IsNothing(H) Then
+        If Not IsNothing(boundCell) Then
             AddHandler cell.DataBinding, AddressOf Me.OnDataBindingCell
         End If
 
@@ -360,13 +360,13 @@ Public Class DatePickerColumn
             If Not _backColor.Equals(Color.Empty) Then .BackColor = _backColor
             If Not _borderColor.Equals(Color.Empty) Then .BorderColor = _borderColor
             .BorderStyle = _borderStyle
-            Dim b As New CommandService
-            .Height = b.Heignt(_Height, Unit.Point(15))
-            .Width = b.Width(_width, Unit.Point(100))
+            Dim service As New CommandService
+            .Height = service.Heignt(_Height, Unit.Point(15))
+            .Width = service.Width(_width, Unit.Point(100))
 
             .ButtonWidth = _ButtonWidth
             .yearGreaterThanPresentYear = _yearGreaterThanPresentYear
-            .ToolTip = _TooolTip
+            .ToolTip = _toolTip
             .Enabled = _enabled
             .Visible = _visible
 

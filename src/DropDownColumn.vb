@@ -299,7 +299,7 @@ Public Class DropDownColumn
     End Property
     Public Overrides Sub InitializeCell(ByVal cell As System.Web.UI.WebControls.TableCell, ByVal columnIndex As Integer, ByVal itemType As System.Web.UI.WebControls.ListItemType)
         MyBase.InitializeCell(cell, columnIndex, itemType)
-        Dim Send As Object = Nothing
+        Dim boundCell As Object = Nothing
 
         Select Case itemType
             Case ListItemType.Header
@@ -307,7 +307,7 @@ Public Class DropDownColumn
             Case ListItemType.AlternatingItem, _
                     ListItemType.EditItem, _
                     ListItemType.Item
-                Send = cell
+                boundCell = cell
                 Dim comboBox As New DropDownList
                 Try
                     Dim Eval As Boolean = False
@@ -402,7 +402,7 @@ Public Class DropDownColumn
                 End With
                 cell.Controls.Add(comboBox)
         End Select
-        If Not IsNothing(Send) Then AddHandler cell.DataBinding, AddressOf OnCellDataBinding
+        If Not IsNothing(boundCell) Then AddHandler cell.DataBinding, AddressOf OnCellDataBinding
     End Sub
     Private Sub OnCellDataBinding(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim cell As TableCell = DirectCast(sender, TableCell)

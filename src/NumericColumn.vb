@@ -310,16 +310,16 @@ Public Class NumericColumn
 #End Region
   Public Overrides Sub InitializeCell(ByVal cell As System.Web.UI.WebControls.TableCell, ByVal columnIndex As Integer, ByVal itemType As System.Web.UI.WebControls.ListItemType)
     MyBase.InitializeCell(cell, columnIndex, itemType)
-    Dim obj As Object = Nothing
+    Dim boundCell As Object = Nothing
     Select Case itemType
       Case System.Web.UI.WebControls.ListItemType.Header
         cell.Text = Me.HeaderText
       Case System.Web.UI.WebControls.ListItemType.Item, System.Web.UI.WebControls.ListItemType.EditItem, System.Web.UI.WebControls.ListItemType.AlternatingItem
-        obj = cell
+        boundCell = cell
         Dim ctl As New NumericColumnControl()
         cell.Controls.Add(ctl)
     End Select
-    If Not IsNothing(obj) Then
+    If Not IsNothing(boundCell) Then
       AddHandler cell.DataBinding, AddressOf BindData
     End If
   End Sub
@@ -336,9 +336,9 @@ Public Class NumericColumn
       If Not df_BorderColor.Equals(Color.Empty) Then .BorderColor = df_BorderColor
 
       .BorderStyle = df_BorderStyle
-      Dim m As New CommandService()
-      .Height = m.Heignt(df_Height, Unit.Point(15))
-      .Width = m.Width(df_Width, Unit.Point(100))
+      Dim service As New CommandService()
+      .Height = service.Heignt(df_Height, Unit.Point(15))
+      .Width = service.Width(df_Width, Unit.Point(100))
 
       .ToolTip = df_ToolTip
       .Enabled = df_Enabled

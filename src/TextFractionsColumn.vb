@@ -624,17 +624,17 @@ Public Class TextFractionsColumn
     End Class
     Public Overrides Sub InitializeCell(ByVal cell As TableCell, ByVal columnIndex As Integer, ByVal itemType As ListItemType)
         MyBase.InitializeCell(cell, columnIndex, itemType)
-        Dim objControl As Object = Nothing
+        Dim boundCell As Object = Nothing
         Select Case itemType
             Case ListItemType.Header
                 cell.Text = HeaderText
             Case ListItemType.Item, ListItemType.AlternatingItem, ListItemType.EditItem
-                objControl = cell
+                boundCell = cell
                 Dim myControl As New TextFractionsColumnControl
                 cell.Controls.Add(myControl)
         End Select
 
-        If Not IsNothing(objControl) Then
+        If Not IsNothing(boundCell) Then
             AddHandler cell.DataBinding, AddressOf CellDataBinding
         End If
     End Sub
@@ -656,9 +656,9 @@ Public Class TextFractionsColumn
                 .BorderColor = Me.BorderColor
             End If
             .BorderStyle = Me.BorderStyle
-            Dim s As New CommandService
-            .Height = s.Heignt(Me.Height, Unit.Point(15))
-            .Width = s.Width(Me.Width, Unit.Point(100))
+            Dim service As New CommandService
+            .Height = service.Heignt(Me.Height, Unit.Point(15))
+            .Width = service.Width(Me.Width, Unit.Point(100))
             .ToolTip = Me.ToolTip
             .Enabled = Me.Enabled
             .Visible = Me.VisibleBox
