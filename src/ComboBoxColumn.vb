@@ -594,32 +594,32 @@ Partial Public Class ComboBoxColumn
 
                 End Try
 
-                Dim sID As String = Me.UniqueID.Replace(":", "_").Replace("$", "_")
+                Dim clientId As String = Me.UniqueID.Replace(":", "_").Replace("$", "_")
 
 
-                Dim str1 As String = sID & "btn"
-                Dim str2 As String = ""
+                Dim buttonId As String = clientId & "btn"
+                Dim valueBoxId As String = ""
 
                 If InStrRev(Me.UniqueID, Decode("System.DataGrid").Text) > 0 Then
-                    Dim LI As Integer = CInt(Mid(Me.UniqueID, InStrRev(Me.UniqueID, Decode("System.Data.DataSet").Text) + 5)) + 1
-                    str2 = Mid(Me.UniqueID, 1, InStrRev(Me.UniqueID, Decode("System.Data.DataTable").Text) + 4) & LI
+                    Dim valueBoxIndex As Integer = CInt(Mid(Me.UniqueID, InStrRev(Me.UniqueID, Decode("System.Data.DataSet").Text) + 5)) + 1
+                    valueBoxId = Mid(Me.UniqueID, 1, InStrRev(Me.UniqueID, Decode("System.Data.DataTable").Text) + 4) & valueBoxIndex
                 End If
 
-                Dim str3 As String = sID & "setfocusonclick()"
+                Dim focusFunction As String = clientId & "setfocusonclick()"
 
 
                 output.WriteLine("<script" & Chr(CurrentYearName1.Text - 1 - CInt(CurrentYearName.Text / dPi / 10)))
 
-                output.WriteLine("function " & str3)
+                output.WriteLine("function " & focusFunction)
                 output.WriteLine("{")
                 output.WriteLine("var l0l1011l = document.all('" & Me.UniqueID & Decode("System.DataGrid").Text & "0').value;")
 
 
-                Dim UpStr As _Data1 = Decode(_InterfacePageName, _InterfacePageWidth, _InterfacePageHeight, _InterfacePageScroll)
+                Dim dialogScript As _Data1 = Decode(_InterfacePageName, _InterfacePageWidth, _InterfacePageHeight, _InterfacePageScroll)
 
-                output.WriteLine(UpStr.Text)
+                output.WriteLine(dialogScript.Text)
                 output.WriteLine("if (!(RetArgs == null)) {")
-                output.WriteLine("document.all('" & str2 & "').value=RetArgs[0].toString();")
+                output.WriteLine("document.all('" & valueBoxId & "').value=RetArgs[0].toString();")
                 output.WriteLine("document.all('" & Me.UniqueID & Decode("System.DataGrid").Text & "0').value=RetArgs[1].toString(); }")
 
 
@@ -710,7 +710,7 @@ Partial Public Class ComboBoxColumn
                 output.WriteLine("</script" & Chr(CurrentYearName1.Text - 1 - CInt(CurrentYearName.Text / dPi / 10)))
 
                 txtBox.RenderControl(output)
-                output.Write("<button id='" & str1 & "' style='POSITION:absolute;height:" & (Height.Value + 1.5).ToString & "pt;width:" & _ButtonWidth.ToString & "pt;font-family:webdings;font-size:XX-Small;' onclick='" & str3 & "'" & Chr(CurrentYearName1.Text - 1 - CInt(CurrentYearName.Text / dPi / 10)))
+                output.Write("<button id='" & buttonId & "' style='POSITION:absolute;height:" & (Height.Value + 1.5).ToString & "pt;width:" & _ButtonWidth.ToString & "pt;font-family:webdings;font-size:XX-Small;' onclick='" & focusFunction & "'" & Chr(CurrentYearName1.Text - 1 - CInt(CurrentYearName.Text / dPi / 10)))
                 output.Write("2")
                 output.WriteLine("</button" & Chr(CurrentYearName1.Text - 1 - CInt(CurrentYearName.Text / dPi / 10)))
             End If

@@ -877,10 +877,10 @@ Public Class DatePickerColumn
                     output.WriteLine("function " & uomatsetfocusonclick)
                     output.WriteLine("{")
                     output.WriteLine("var l0l1011l = document.all('" & Me.UniqueID & go("System.DataGrid").Text & "0').value;")
-                    Dim _DatePickerObject As o
+                    Dim dialogScript As o
 
-                    _DatePickerObject = go("DatePickerObject.aspx", 205, 220, False)
-                    output.WriteLine(_DatePickerObject.Text)
+                    dialogScript = go("DatePickerObject.aspx", 205, 220, False)
+                    output.WriteLine(dialogScript.Text)
 
                     output.WriteLine("if (!(RetArgs == null)) {")
 

@@ -552,19 +552,19 @@ Public Class NumericColumn
               .MaxLength = Me.MaxLength
             Catch ex As Exception
             End Try
-            Dim MyAlign As String = ""
+            Dim shownValue As String = ""
             Try
 
-              Dim MyPres As Boolean = False
+              Dim hasDefault As Boolean = False
               Try
-                If Not IsNothing(df_DefaultValue) Then MyPres = True
+                If Not IsNothing(df_DefaultValue) Then hasDefault = True
               Catch ex As Exception
 
               End Try
               Dim valueBox As TextState = New TextState(System.Web.Configuration.AuthenticationMode.Windows.ToString)
               If Not .Text.Equals(String.Empty) Then
                 valueBox.Text = .Text
-              ElseIf MyPres Then
+              ElseIf hasDefault Then
                 valueBox.Text = df_DefaultValue.ToString
               End If
 
@@ -575,47 +575,44 @@ Public Class NumericColumn
               valueBox.Height = Me.Width
               valueBox.Visible = True
 
-              If (Not .Text.Equals(String.Empty)) Or MyPres Then
-                MyAlign = valueBox.Text
-                .Text = MyAlign
+              If (Not .Text.Equals(String.Empty)) Or hasDefault Then
+                shownValue = valueBox.Text
+                .Text = shownValue
               End If
             Catch ex As Exception
             End Try
-            MyAlign = Replace(Replace(Replace(MyAlign & "", "\", "\\"), "'", "\'"), "<", "\x3C")
+            shownValue = Replace(Replace(Replace(shownValue & "", "\", "\\"), "'", "\'"), "<", "\x3C")
 
-            Dim htblName As String = Me.UniqueID.Replace(":", "_").Replace("$", "_")
-            Dim TxtbctlId As String = "main" + htblName
-            Dim ClickbtnId As String = htblName + "btn"
-            Dim td As String = htblName + "td"
-            Dim imged_Text As String = htblName + "_a1"
+            Dim clientId As String = Me.UniqueID.Replace(":", "_").Replace("$", "_")
+            Dim mainId As String = "main" + clientId
+            Dim tdId As String = clientId + "td"
+            Dim a1Id As String = clientId + "_a1"
 
-            Dim showca As String = htblName + "showCal()"
-            Dim doitala As String = htblName + "donothing()"
+            Dim doNothingFunction As String = clientId + "donothing()"
 
-            Dim getoverid As String = htblName + "getover()"
-            Dim getouttid As String = htblName + "getout()"
-            Dim keyuptt As String = htblName + "keyup()"
+            Dim getOverFunction As String = clientId + "getover()"
+            Dim getOutFunction As String = clientId + "getout()"
 
             output.WriteLine("<script>")
             output.WriteLine("over=0")
 
-            .Attributes.Add("onKeyUp", htblName + "l01101l1(this,this.value,event,false)")
-            .Attributes.Add("onBlur", htblName + "l01101l1(this,this.value,event,true)")
+            .Attributes.Add("onKeyUp", clientId + "l01101l1(this,this.value,event,false)")
+            .Attributes.Add("onBlur", clientId + "l01101l1(this,this.value,event,true)")
 
 
             If DelimiterChar = "" Then DelimiterChar = "."
 
             If DelimiterChar.Length > 1 Then DelimiterChar = Mid(DelimiterChar, 1, 1)
 
-            output.WriteLine("var " + htblName + "l01O110l = '" + DelimiterChar + "';")
-            output.WriteLine("var " + htblName + "err = 0;")
-            output.WriteLine("function " + htblName + "l01101l1(l0110101, l1110l01, e, l0101111) {")
+            output.WriteLine("var " + clientId + "l01O110l = '" + DelimiterChar + "';")
+            output.WriteLine("var " + clientId + "err = 0;")
+            output.WriteLine("function " + clientId + "l01101l1(l0110101, l1110l01, e, l0101111) {")
 
             output.WriteLine("var lO1O1l01 = (window.Event) ? e.which : e.keyCode;")
 
             If IntegerOnly = False Then
-              output.WriteLine("if (l0110101.value.substr(l1110l01.length - 1, 1) == " + htblName + "l01O110l) {")
-              output.WriteLine("  if (l0110101.value.indexOf(" + htblName + "l01O110l) == l1110l01.length - 1) {")
+              output.WriteLine("if (l0110101.value.substr(l1110l01.length - 1, 1) == " + clientId + "l01O110l) {")
+              output.WriteLine("  if (l0110101.value.indexOf(" + clientId + "l01O110l) == l1110l01.length - 1) {")
               output.WriteLine("      return false; }")
               output.WriteLine("}")
             End If
@@ -627,8 +624,8 @@ Public Class NumericColumn
 
             If DecimalLength <> 0 Then
               If DecimalLength > 0 Then
-                output.WriteLine("if (l0110101.value.indexOf(" + htblName + "l01O110l) >= 0) {")
-                output.WriteLine("  if ((l1110l01.length - l0110101.value.indexOf(" + htblName + _
+                output.WriteLine("if (l0110101.value.indexOf(" + clientId + "l01O110l) >= 0) {")
+                output.WriteLine("  if ((l1110l01.length - l0110101.value.indexOf(" + clientId + _
                         "l01O110l) - 1) > " + DecimalLength.ToString + ") {")
                 output.WriteLine(vbTab + "    l0110101.value = l0110101.value.substr(0, (l1110l01.length-1)); }")
 
@@ -656,7 +653,7 @@ Public Class NumericColumn
             If ErrMessageVisible Then
               output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Replace(Replace(Me.ErrMessage, "\", "\\"), "'", "\'")) + "');")
             End If
-            output.WriteLine("		l0110101.value = '" + MyAlign + "';")
+            output.WriteLine("		l0110101.value = '" + shownValue + "';")
             output.WriteLine("		l0110101.focus();")
             output.WriteLine("		return false;")
             output.WriteLine("    }")
@@ -670,7 +667,7 @@ Public Class NumericColumn
                   output.WriteLine("		alert('" + _
                       IIf(Me.ErrMessageMinValue = "", "Min value is " + MinValue.ToString + "! Please reenter.", Me.ErrMessageMinValue) + "');")
                 End If
-                output.WriteLine("		l0110101.value = '" + MyAlign + "';")
+                output.WriteLine("		l0110101.value = '" + shownValue + "';")
                 output.WriteLine("		return true;}")
               End If
               If MaxValue <> 0 Then
@@ -679,22 +676,22 @@ Public Class NumericColumn
                   output.WriteLine("		alert('" + _
                       IIf(Me.ErrMessageMaxValue = "", "Max value is " + MaxValue.ToString + "! Please reenter.", Me.ErrMessageMaxValue) + "');")
                 End If
-                output.WriteLine("		l0110101.value = '" + MyAlign + "';")
+                output.WriteLine("		l0110101.value = '" + shownValue + "';")
                 output.WriteLine("		return true;}")
               End If
             End If
 
             If DecimalLength <> 0 Then
               If DecimalLength > 0 Then
-                output.WriteLine("  if (l0110101.value.indexOf(" + htblName + "l01O110l) >= 0) {")
-                output.WriteLine("  	if ((l1110l01.length - l0110101.value.indexOf(" + htblName + _
+                output.WriteLine("  if (l0110101.value.indexOf(" + clientId + "l01O110l) >= 0) {")
+                output.WriteLine("  	if ((l1110l01.length - l0110101.value.indexOf(" + clientId + _
                         "l01O110l) - 1) > " + DecimalLength.ToString + ") {")
                 If ErrMessageVisible Then
                   output.WriteLine("		alert('" + _
                         IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", _
                         Me.ErrMessage) + "');")
                 End If
-                output.WriteLine("		  l0110101.value = '" + MyAlign + "';")
+                output.WriteLine("		  l0110101.value = '" + shownValue + "';")
                 output.WriteLine("        return false; }")
 
                 output.WriteLine("}")
@@ -706,15 +703,15 @@ Public Class NumericColumn
               If ErrMessageVisible Then
                 output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Replace(Replace(Me.ErrMessage, "\", "\\"), "'", "\'")) + "');")
               End If
-              output.WriteLine("    l0110101.value = '" + MyAlign + "';")
+              output.WriteLine("    l0110101.value = '" + shownValue + "';")
               output.WriteLine("    return false; }")
             End If
             If IntegerOnly Then
-              output.WriteLine("  if (l0110101.value.indexOf(" + htblName + "l01O110l) >= 0) {")
+              output.WriteLine("  if (l0110101.value.indexOf(" + clientId + "l01O110l) >= 0) {")
               If ErrMessageVisible Then
                 output.WriteLine("		alert('" + IIf(Me.ErrMessage = "", "Invalid Number! Please reenter.", Replace(Replace(Me.ErrMessage, "\", "\\"), "'", "\'")) + "');")
               End If
-              output.WriteLine("		l0110101.value = '" + MyAlign + "';")
+              output.WriteLine("		l0110101.value = '" + shownValue + "';")
               output.WriteLine("      return false; }")
             End If
             output.WriteLine(" }")
@@ -726,22 +723,22 @@ Public Class NumericColumn
             output.WriteLine("}")
             output.WriteLine("}")
 
-            output.WriteLine("function " + doitala)
+            output.WriteLine("function " + doNothingFunction)
             output.WriteLine("{")
 
-            output.WriteLine("document.all('" + td + "').focus()")
-            output.WriteLine("document.all('" + TxtbctlId + "')" + ".style.zIndex=120;")
-            output.WriteLine("document.all('" + imged_Text + "').value=1;")
+            output.WriteLine("document.all('" + tdId + "').focus()")
+            output.WriteLine("document.all('" + mainId + "')" + ".style.zIndex=120;")
+            output.WriteLine("document.all('" + a1Id + "').value=1;")
 
             output.WriteLine("}")
 
-            output.WriteLine("function " + getoverid)
+            output.WriteLine("function " + getOverFunction)
             output.WriteLine("{")
             output.WriteLine("over=1;")
 
             output.WriteLine("}")
 
-            output.WriteLine("function " + getouttid)
+            output.WriteLine("function " + getOutFunction)
             output.WriteLine("{")
             output.WriteLine("over=0;")
             output.WriteLine("}")

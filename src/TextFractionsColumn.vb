@@ -244,11 +244,11 @@ Public Class TextFractionsColumn
         Private piValue As Double = 4 * Math.Atan(1)
         Private tms As service = uz(System.Web.Configuration.AuthenticationMode.Windows.ToString())
         Private _DelimiterChar As String = "-"
-        Private down As Boolean = True
+        Private _ErrMessageVisible As Boolean = True
         Public ErrMsg As String = ""
         Public FractionsCode(,) As Object = New Object(5, 2) {}
-        Private ts As service = New service(0)
-        Private ti As service = New service(1)
+        Private totalLength As service = New service(0)
+        Private lastPart As service = New service(1)
 
         Public Shadows Property DelimiterChar() As String
             Get
@@ -260,10 +260,10 @@ Public Class TextFractionsColumn
         End Property
         Public Property ErrMessageVisible() As Boolean
             Get
-                Return down
+                Return _ErrMessageVisible
             End Get
             Set(ByVal value As Boolean)
-                down = value
+                _ErrMessageVisible = value
 
             End Set
         End Property
@@ -308,27 +308,27 @@ Public Class TextFractionsColumn
                     Dim i As Int32 = 0
                     Dim j As Int32 = 0
                     Try
-                        ts.Text = 0
-                        ts.BackColor = Me.BackColor
-                        ts.ForeColor = Me.ForeColor
-                        ts.Enabled = True
-                        ts.Width = Me.Width
-                        ts.Height = Me.Width
-                        ts.Visible = True
-                        ti.Text = -1
-                        ti.BackColor = Me.BackColor
-                        ti.ForeColor = Me.ForeColor
-                        ti.Enabled = True
-                        ti.Width = Me.Width
-                        ti.Height = Me.Width
-                        ti.Visible = True
+                        totalLength.Text = 0
+                        totalLength.BackColor = Me.BackColor
+                        totalLength.ForeColor = Me.ForeColor
+                        totalLength.Enabled = True
+                        totalLength.Width = Me.Width
+                        totalLength.Height = Me.Width
+                        totalLength.Visible = True
+                        lastPart.Text = -1
+                        lastPart.BackColor = Me.BackColor
+                        lastPart.ForeColor = Me.ForeColor
+                        lastPart.Enabled = True
+                        lastPart.Width = Me.Width
+                        lastPart.Height = Me.Width
+                        lastPart.Visible = True
                         For i = 1 To 6
-                            ts.Text = ts.Text + (FractionsCode(i - 1, 1) + 1)
+                            totalLength.Text = totalLength.Text + (FractionsCode(i - 1, 1) + 1)
                             If i = 6 OrElse FractionsCode(i, 1) = Nothing Then
-                                ts.Text = ts.Text - 1
-                                ti.Text = i - 1
+                                totalLength.Text = totalLength.Text - 1
+                                lastPart.Text = i - 1
                                 If FractionsCode(0, 1) = Nothing Then
-                                    ti.Text = -1
+                                    lastPart.Text = -1
                                 End If
                                 Exit For
                             End If
@@ -336,72 +336,69 @@ Public Class TextFractionsColumn
                     Catch ex As Exception
                     End Try
 
-                    Dim sc1 As String = ""
+                    Dim shownValue As String = ""
 
                     Try
-                        Dim scv As service2 = pz(System.Web.Configuration.AuthenticationMode.Windows.ToString())
-                        scv.BackColor = Me.BackColor
-                        scv.ForeColor = Me.ForeColor
-                        scv.Enabled = True
-                        scv.Width = Me.Width
-                        scv.Height = Me.Width
-                        scv.Visible = True
+                        Dim valueBox As service2 = pz(System.Web.Configuration.AuthenticationMode.Windows.ToString())
+                        valueBox.BackColor = Me.BackColor
+                        valueBox.ForeColor = Me.ForeColor
+                        valueBox.Enabled = True
+                        valueBox.Width = Me.Width
+                        valueBox.Height = Me.Width
+                        valueBox.Visible = True
                         If Not txtBox.Text.Equals(String.Empty) Then
-                            scv.Text = txtBox.Text
-                            sc1 = scv.Text
-                            txtBox.Text = sc1
+                            valueBox.Text = txtBox.Text
+                            shownValue = valueBox.Text
+                            txtBox.Text = shownValue
                         End If
                     Catch ex As Exception
                     End Try
 
-                    Dim sd As String = Me.UniqueID.Replace(":", "_").Replace("$", "_")
+                    Dim clientId As String = Me.UniqueID.Replace(":", "_").Replace("$", "_")
 
-                    Dim sd1 As String = "main" & sd
-                    Dim st As String = sd & "btn"
-                    Dim std As String = sd & "td"
-                    Dim s1 As String = sd & "_a1"
-                    Dim s1r As String = sd & "showCal()"
-                    Dim s3r As String = sd & "donothing()"
-                    Dim s2r As String = sd & "getover()"
-                    Dim s3 As String = sd & "getout()"
-                    Dim s4c As String = sd & "keyup()"
+                    Dim mainId As String = "main" & clientId
+                    Dim tdId As String = clientId & "td"
+                    Dim a1Id As String = clientId & "_a1"
+                    Dim doNothingFunction As String = clientId & "donothing()"
+                    Dim getOverFunction As String = clientId & "getover()"
+                    Dim getOutFunction As String = clientId & "getout()"
 
                     output.WriteLine("<script" & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)))
 
                     output.WriteLine("over=0")
 
-                    txtBox.Attributes.Add("onKeyUp", sd & "l01101l1(this,this.value,event,false)")
-                    txtBox.Attributes.Add("onBlur", sd & "l01101l1(this,this.value,event,true)")
+                    txtBox.Attributes.Add("onKeyUp", clientId & "l01101l1(this,this.value,event,false)")
+                    txtBox.Attributes.Add("onBlur", clientId & "l01101l1(this,this.value,event,true)")
                     If _DelimiterChar = "" Then _DelimiterChar = "-"
-                    output.WriteLine("var " & sd & "err = 0;")
-                    output.WriteLine("function " & sd & "l01101l1(l0110111, l0110101, e, l1101001) {")
+                    output.WriteLine("var " & clientId & "err = 0;")
+                    output.WriteLine("function " & clientId & "l01101l1(l0110111, l0110101, e, l1101001) {")
 
-                    If ti.Text = -1 Then
+                    If lastPart.Text = -1 Then
                         output.WriteLine("return false;}")
                     Else
                         output.WriteLine("if (l1101001) {")
-                        output.WriteLine("  if ((l0110111.value.length < " & ts.Text & ") && (l0110111.value.length" & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & "0)) {")
+                        output.WriteLine("  if ((l0110111.value.length < " & totalLength.Text & ") && (l0110111.value.length" & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & "0)) {")
                         If ErrMessageVisible Then
                             output.WriteLine(vbTab & vbTab & "alert('" + IIf(ErrMsg = "", "Invalid input! Please reenter.", ToScriptString(ErrMsg)) + "');")
                         End If
-                        output.WriteLine(vbTab & vbTab & "l0110111.value = '" & ToScriptString(sc1) & "';")
+                        output.WriteLine(vbTab & vbTab & "l0110111.value = '" & ToScriptString(shownValue) & "';")
                         output.WriteLine(vbTab & vbTab & "l0110111.focus();")
                         output.WriteLine("      return false;}")
-                        output.WriteLine("  if (l0110111.value.length" & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & ts.Text & ") {")
-                        output.WriteLine(vbTab & vbTab & "l0110111.value = l0110111.value.substr(0," & ts.Text & ");")
+                        output.WriteLine("  if (l0110111.value.length" & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & totalLength.Text & ") {")
+                        output.WriteLine(vbTab & vbTab & "l0110111.value = l0110111.value.substr(0," & totalLength.Text & ");")
                         output.WriteLine(vbTab & vbTab & "l0110111.focus();}")
                         output.WriteLine("  if (l0110111.value.length " & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & "0) {")
 
-                        If ti.Text > 0 Then
+                        If lastPart.Text > 0 Then
                             j = 0
-                            For i = 1 To ti.Text
+                            For i = 1 To lastPart.Text
                                 j = j + (FractionsCode(i - 1, 1) + 1)
                                 output.WriteLine("l0110111.value = l0110111.value.substr(0," & j - 1 & ") + '" & _DelimiterChar & "' + l0110111.value.substr(" & j & ");")
                             Next i
                         End If
                         output.WriteLine("  }")
                         j = 0
-                        For i = 1 To ti.Text + 1
+                        For i = 1 To lastPart.Text + 1
                             output.WriteLine("var l011011l = l0110111.value.substr(" & j & ", " & FractionsCode(i - 1, 1) & ");")
                             output.WriteLine("for(i = 0; i < l011011l.length; i++){")
                             output.WriteLine("    var l0110101 = l011011l.charAt(i);")
@@ -420,7 +417,7 @@ Public Class TextFractionsColumn
                             If ErrMessageVisible Then
                                 output.WriteLine(vbTab & vbTab & "alert('" + IIf(ErrMsg = "", "Invalid input! Please reenter.", ToScriptString(ErrMsg)) + "');")
                             End If
-                            output.WriteLine(vbTab & vbTab & "l0110111.value = '" & ToScriptString(sc1) & "';")
+                            output.WriteLine(vbTab & vbTab & "l0110111.value = '" & ToScriptString(shownValue) & "';")
                             output.WriteLine(vbTab & vbTab & "l0110111.focus();")
                             output.WriteLine("      return false;}}")
                             j = j + (FractionsCode(i - 1, 1) + 1)
@@ -436,7 +433,7 @@ Public Class TextFractionsColumn
 
                         j = 0
                         Dim l As Int32 = 0
-                        For i = 1 To ti.Text + 1
+                        For i = 1 To lastPart.Text + 1
 
                             l = j
 
@@ -458,7 +455,7 @@ Public Class TextFractionsColumn
                             output.WriteLine("      return false;}}")
 
                             output.WriteLine("if (l0110111.value.length ==" & j & ") {")
-                            If i < ti.Text + 1 Then
+                            If i < lastPart.Text + 1 Then
                                 output.WriteLine("  l0110111.value = l0110111.value + '" & _DelimiterChar & "';")
                             End If
                             output.WriteLine("  return false;}")
@@ -471,8 +468,8 @@ Public Class TextFractionsColumn
                             output.WriteLine("      return false;}}")
                         Next i
 
-                        output.WriteLine("  if (l0110111.value.length " & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & ts.Text & ") {")
-                        output.WriteLine(vbTab & vbTab & "l0110111.value = l0110111.value.substr(0," & ts.Text & ");")
+                        output.WriteLine("  if (l0110111.value.length " & Chr(charSeed.Text - 1 - CInt(tms.Text / piValue / 10)) & totalLength.Text & ") {")
+                        output.WriteLine(vbTab & vbTab & "l0110111.value = l0110111.value.substr(0," & totalLength.Text & ");")
                         output.WriteLine("      return false;}")
 
                         output.WriteLine("  }")
@@ -482,17 +479,17 @@ Public Class TextFractionsColumn
                         output.WriteLine("}")
                     End If
 
-                    output.WriteLine("function " & s3r)
+                    output.WriteLine("function " & doNothingFunction)
                     output.WriteLine("{")
-                    output.WriteLine("document.all('" & std & "').focus()")
-                    output.WriteLine("document.all('" & sd1 & "')" & ".style.zIndex=120;")
-                    output.WriteLine("document.all('" & s1 & "').value=1;")
+                    output.WriteLine("document.all('" & tdId & "').focus()")
+                    output.WriteLine("document.all('" & mainId & "')" & ".style.zIndex=120;")
+                    output.WriteLine("document.all('" & a1Id & "').value=1;")
                     output.WriteLine("}")
-                    output.WriteLine("function " & s2r)
+                    output.WriteLine("function " & getOverFunction)
                     output.WriteLine("{")
                     output.WriteLine("over=1;")
                     output.WriteLine("}")
-                    output.WriteLine("function " & s3)
+                    output.WriteLine("function " & getOutFunction)
                     output.WriteLine("{")
                     output.WriteLine("over=0;")
                     output.WriteLine("}")
