@@ -385,19 +385,19 @@ Public Class DropDownColumn
 
                     .BorderStyle = BorderStyle
                     Dim sizeService As New CommandService
-                    .Height = sizeService.Heignt(Height, DirectCast(cell, TableCell).Height)
-                    .Width = sizeService.Width(Width, DirectCast(cell, TableCell).Width)
+                    .Height = sizeService.Heignt(Height, cell.Height)
+                    .Width = sizeService.Width(Width, cell.Width)
 
                     .ToolTip = Me.ToolTip
                     .Enabled = Me.Enabled
                     .Visible = Me.VisibleBox
-                    .Font.Bold = IIf(IsNothing(Me.Font_Bold), DirectCast(cell, TableCell).Font.Bold, Me.Font_Bold)
-                    .Font.Italic = IIf(IsNothing(Me.Font_Italic), DirectCast(cell, TableCell).Font.Italic, Me.Font_Italic)
-                    .Font.Overline = IIf(IsNothing(Me.Font_Overline), DirectCast(cell, TableCell).Font.Overline, Me.Font_Overline)
-                    .Font.Strikeout = IIf(IsNothing(Me.Font_Strikeout), DirectCast(cell, TableCell).Font.Strikeout, Me.Font_Strikeout)
-                    .Font.Underline = IIf(IsNothing(Me.Font_Underline), DirectCast(cell, TableCell).Font.Underline, Me.Font_Underline)
-                    .Font.Name = IIf(IsNothing(Me.Font_Name), DirectCast(cell, TableCell).Font.Name, Me.Font_Name)
-                    .Font.Size = IIf(Me.Font_Size.Equals(FontUnit.Point(0)), DirectCast(cell, TableCell).Font.Size, Me.Font_Size)
+                    .Font.Bold = IIf(IsNothing(Me.Font_Bold), cell.Font.Bold, Me.Font_Bold)
+                    .Font.Italic = IIf(IsNothing(Me.Font_Italic), cell.Font.Italic, Me.Font_Italic)
+                    .Font.Overline = IIf(IsNothing(Me.Font_Overline), cell.Font.Overline, Me.Font_Overline)
+                    .Font.Strikeout = IIf(IsNothing(Me.Font_Strikeout), cell.Font.Strikeout, Me.Font_Strikeout)
+                    .Font.Underline = IIf(IsNothing(Me.Font_Underline), cell.Font.Underline, Me.Font_Underline)
+                    .Font.Name = IIf(IsNothing(Me.Font_Name), cell.Font.Name, Me.Font_Name)
+                    .Font.Size = IIf(Me.Font_Size.Equals(FontUnit.Point(0)), cell.Font.Size, Me.Font_Size)
 
                 End With
                 cell.Controls.Add(comboBox)
@@ -421,13 +421,13 @@ Public Class DropDownColumn
             .ToolTip = Me.ToolTip
             .Enabled = Me.Enabled
             .Visible = Me.VisibleBox
-            .Font.Bold = IIf(IsNothing(Me.Font_Bold), DirectCast(cell, TableCell).Font.Bold, Me.Font_Bold)
-            .Font.Italic = IIf(IsNothing(Me.Font_Italic), DirectCast(cell, TableCell).Font.Italic, Me.Font_Italic)
-            .Font.Overline = IIf(IsNothing(Me.Font_Overline), DirectCast(cell, TableCell).Font.Overline, Me.Font_Overline)
-            .Font.Strikeout = IIf(IsNothing(Me.Font_Strikeout), DirectCast(cell, TableCell).Font.Strikeout, Me.Font_Strikeout)
-            .Font.Underline = IIf(IsNothing(Me.Font_Underline), DirectCast(cell, TableCell).Font.Underline, Me.Font_Underline)
-            .Font.Name = IIf(IsNothing(Me.Font_Name), DirectCast(cell, TableCell).Font.Name, Me.Font_Name)
-            .Font.Size = IIf(Me.Font_Size.Equals(FontUnit.Point(0)), DirectCast(cell, TableCell).Font.Size, Me.Font_Size)
+            .Font.Bold = IIf(IsNothing(Me.Font_Bold), cell.Font.Bold, Me.Font_Bold)
+            .Font.Italic = IIf(IsNothing(Me.Font_Italic), cell.Font.Italic, Me.Font_Italic)
+            .Font.Overline = IIf(IsNothing(Me.Font_Overline), cell.Font.Overline, Me.Font_Overline)
+            .Font.Strikeout = IIf(IsNothing(Me.Font_Strikeout), cell.Font.Strikeout, Me.Font_Strikeout)
+            .Font.Underline = IIf(IsNothing(Me.Font_Underline), cell.Font.Underline, Me.Font_Underline)
+            .Font.Name = IIf(IsNothing(Me.Font_Name), cell.Font.Name, Me.Font_Name)
+            .Font.Size = IIf(Me.Font_Size.Equals(FontUnit.Point(0)), cell.Font.Size, Me.Font_Size)
 
         End With
 
