@@ -85,9 +85,6 @@ Partial Class DataGridCommands
     Private Function Get_Command_Data() As DataSet
         Return New CommandService().ParseGridColumns()
     End Function
-    Private Function cs522() As DataSet
-        Return Get_Command_Data()
-    End Function
 
     Private Sub MessageBox(ByVal ThisPage As Page, Optional ByVal Message As String = "")
         Call New CommandService().MessageBox(ThisPage, Message)

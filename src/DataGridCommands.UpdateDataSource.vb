@@ -129,25 +129,22 @@ Partial Public Class DataGridCommands
             ' The tables of ds are read by cell position. Table colIndex describes grid column
             ' colIndex: its TableName holds the editor kind and its first row's "DataField"
             ' names the target column in SourceTable.
-            ds = cs522()
+            ds = Get_Command_Data()
             ' Grid item rowIndex is written to SourceTable row rowIndex, so the grid items
             ' must be in the same order and count as the table rows.
             For rowIndex As Integer = 0 To grid.Items.Count - 1
 
-                Dim kol As New DataGridCommands.DataGridLengthInt(CInt(csGr))
-                kol.Text = CType(grid.Items(rowIndex), TableRow).Cells.Count
-
                 ' The loop runs over the cells of the current row, so ds needs at least one
                 ' table per cell. The editor kind is found by a substring match of the table
                 ' name, and the first matching branch wins.
-                For colIndex As Integer = 0 To kol.Text - 1
+                For colIndex As Integer = 0 To grid.Items(rowIndex).Cells.Count - 1
 
                     If (InStr(ds.Tables(colIndex).TableName, "TEXTBOX" & GetLon(csrt, True).Text) > 0) Then
                         Dim ctrltext As Object
                         Try
                             ' Each cell is wrapped in its own Try, so a failed read or write
                             ' skips only that cell and leaves its SourceTable value as it was.
-                            ctrltext = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(0)
+                            ctrltext = grid.Items(rowIndex).Cells(colIndex).Controls(0)
                             If ctrltext.Text = String.Empty Then
                                 ' An empty editor stores DBNull. If the target column does not
                                 ' allow nulls, the assignment throws and the cell is skipped.
@@ -162,7 +159,7 @@ Partial Public Class DataGridCommands
                             Or InStr(ds.Tables(colIndex).TableName, "TEXTEDIT" & GetLon(csrt, True).Text) > 0) Then
                         Dim ctrltext As Object
                         Try
-                            ctrltext = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(0)
+                            ctrltext = grid.Items(rowIndex).Cells(colIndex).Controls(0)
                             ' These editors hold their text box in a txtBox member rather than
                             ' being a TextBox themselves.
                             If ctrltext.txtBox.Text = String.Empty Then
@@ -176,7 +173,7 @@ Partial Public Class DataGridCommands
                              Or InStr(ds.Tables(colIndex).TableName, "UPDOWN" & GetLon(csrt, True).Text) > 0) Then
                         Dim ctrlddl As Object
                         Try
-                            ctrlddl = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(0)
+                            ctrlddl = grid.Items(rowIndex).Cells(colIndex).Controls(0)
                             ' Emptiness is tested on the item's display text, but the stored
                             ' value is the item's Value.
                             If ctrlddl.SelectedItem.Text = String.Empty Then
@@ -188,10 +185,10 @@ Partial Public Class DataGridCommands
                         End Try
                     ElseIf (InStr(ds.Tables(colIndex).TableName, "DATEPICKER" & GetLon(csrt, True).Text) > 0) Then
                         Dim ctrlddp As Object
-                        Dim foordate As String
+                        Dim dateFormat As String
                         Dim thistime As Date
                         Try
-                            ctrlddp = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(0)
+                            ctrlddp = grid.Items(rowIndex).Cells(colIndex).Controls(0)
                             If ctrlddp.txtBox.Text = String.Empty Then
                                 SourceTable.Rows(rowIndex).Item(ds.Tables(colIndex).Rows(0)("DataField")) = Convert.DBNull
                             Else
@@ -212,26 +209,26 @@ Partial Public Class DataGridCommands
                                     ' followed by the format name. The format name is read
                                     ' from index 2 onwards, and the leading number is used
                                     ' only in the two-digit-year branches.
-                                    foordate = ctrlddp.Attributes.Item("tag").ToString.Substring(2)
-                                    If foordate = "MMDDYYYY" Then
+                                    dateFormat = ctrlddp.Attributes.Item("tag").ToString.Substring(2)
+                                    If dateFormat = "MMDDYYYY" Then
                                         ' Fixed positions expect two-character fields with one
                                         ' separator between them, like "12/25/2006". With a
                                         ' stored value of 14:30:15 this gives 25 December 2006
                                         ' 14:30:15.
                                         myDate = New DateTime(CInt(ctrlddp.txtBox.Text.Substring(6)), CInt(ctrlddp.txtBox.Text.Substring(0, 2)), CInt(ctrlddp.txtBox.Text.Substring(3, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         pickedDate = myDate
-                                    ElseIf foordate = "MMDDYY" Then
-                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > CInt(Year(Now)) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
+                                    ElseIf dateFormat = "MMDDYY" Then
+                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > Year(Now) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
                                         myDate = New DateTime(myInt, CInt(ctrlddp.txtBox.Text.Substring(0, 2)), CInt(ctrlddp.txtBox.Text.Substring(3, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         pickedDate = myDate
-                                    ElseIf foordate = "DDMMYYYY" Then
+                                    ElseIf dateFormat = "DDMMYYYY" Then
                                         myDate = New DateTime(CInt(ctrlddp.txtBox.Text.Substring(6)), CInt(ctrlddp.txtBox.Text.Substring(3, 2)), CInt(ctrlddp.txtBox.Text.Substring(0, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         pickedDate = myDate
-                                    ElseIf foordate = "DDMMYY" Then
-                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > CInt(Year(Now)) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
+                                    ElseIf dateFormat = "DDMMYY" Then
+                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > Year(Now) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
                                         myDate = New DateTime(myInt, CInt(ctrlddp.txtBox.Text.Substring(3, 2)), CInt(ctrlddp.txtBox.Text.Substring(0, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         pickedDate = myDate
-                                    ElseIf foordate = "YYYYMMDD" Then
+                                    ElseIf dateFormat = "YYYYMMDD" Then
                                         ' The year comes first here, so "2006-12-25" is read
                                         ' from positions 0, 5 and 8.
                                         myDate = New DateTime(CInt(ctrlddp.txtBox.Text.Substring(0, 4)), CInt(ctrlddp.txtBox.Text.Substring(5, 2)), CInt(ctrlddp.txtBox.Text.Substring(8, 2)), thistime.Hour, thistime.Minute, thistime.Second)
@@ -250,10 +247,10 @@ Partial Public Class DataGridCommands
                         End Try
                     ElseIf (InStr(ds.Tables(colIndex).TableName, "DATETIME" & GetLon(csrt, True).Text) > 0) Then
                         Dim ctrlddp As Object
-                        Dim foordate As String
+                        Dim dateFormat As String
                         Dim thistime As Date
                         Try
-                            ctrlddp = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(0)
+                            ctrlddp = grid.Items(rowIndex).Cells(colIndex).Controls(0)
                             If ctrlddp.txtBox.Text = String.Empty Then
                                 SourceTable.Rows(rowIndex).Item(ds.Tables(colIndex).Rows(0)("DataField")) = Convert.DBNull
                             Else
@@ -265,36 +262,36 @@ Partial Public Class DataGridCommands
 
                                 Dim myDate As DateTime
                                 Try
-                                    foordate = ctrlddp.Attributes.Item("tag").ToString.Substring(2)
-                                    If foordate = "MMDDYYYY" Then
+                                    dateFormat = ctrlddp.Attributes.Item("tag").ToString.Substring(2)
+                                    If dateFormat = "MMDDYYYY" Then
                                         myDate = New DateTime(CInt(ctrlddp.txtBox.Text.Substring(6)), CInt(ctrlddp.txtBox.Text.Substring(0, 2)), CInt(ctrlddp.txtBox.Text.Substring(3, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         DateWithHours = myDate
-                                    ElseIf foordate = "MMDDYY" Then
-                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > CInt(Year(Now)) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
+                                    ElseIf dateFormat = "MMDDYY" Then
+                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > Year(Now) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
                                         myDate = New DateTime(myInt, CInt(ctrlddp.txtBox.Text.Substring(0, 2)), CInt(ctrlddp.txtBox.Text.Substring(3, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         DateWithHours = myDate
-                                    ElseIf foordate = "DDMMYYYY" Then
+                                    ElseIf dateFormat = "DDMMYYYY" Then
                                         myDate = New DateTime(CInt(ctrlddp.txtBox.Text.Substring(6)), CInt(ctrlddp.txtBox.Text.Substring(3, 2)), CInt(ctrlddp.txtBox.Text.Substring(0, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         DateWithHours = myDate
-                                    ElseIf foordate = "DDMMYY" Then
-                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > CInt(Year(Now)) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
+                                    ElseIf dateFormat = "DDMMYY" Then
+                                        Dim myInt As Integer = CInt(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) + IIf(CInt(ctrlddp.txtBox.Text.Substring(6, 2)) > Year(Now) Mod 100 + CInt(CType(ctrlddp.Attributes.Item("tag"), String).Substring(0, 2)), 1900, 2000))
                                         myDate = New DateTime(myInt, CInt(ctrlddp.txtBox.Text.Substring(3, 2)), CInt(ctrlddp.txtBox.Text.Substring(0, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         DateWithHours = myDate
-                                    ElseIf foordate = "YYYYMMDD" Then
+                                    ElseIf dateFormat = "YYYYMMDD" Then
                                         myDate = New DateTime(CInt(ctrlddp.txtBox.Text.Substring(0, 4)), CInt(ctrlddp.txtBox.Text.Substring(5, 2)), CInt(ctrlddp.txtBox.Text.Substring(8, 2)), thistime.Hour, thistime.Minute, thistime.Second)
                                         DateWithHours = myDate
-                                    ElseIf foordate = "HHMM12" Then
+                                    ElseIf dateFormat = "HHMM12" Then
                                         ' For 12-hour formats the second control of the cell
                                         ' is the AM/PM selector. Selected index 1 adds 12
                                         ' hours.
-                                        Dim ccddp As Object = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(1)
+                                        Dim ccddp As Object = grid.Items(rowIndex).Cells(colIndex).Controls(1)
                                         ' The hour is taken modulo 12 first, so "12:30" gives
                                         ' hour 0 with index 0 and hour 12 with index 1, while
                                         ' "03:15" with index 1 gives 15.
-                                        Dim myInt As Integer = CInt((CInt(ctrlddp.txtBox.Text.Substring(0, 2)) Mod 12) + IIf(CType(ccddp.SelectedIndex, Object) = "1", 12, 0))
+                                        Dim myInt As Integer = CInt((CInt(ctrlddp.txtBox.Text.Substring(0, 2)) Mod 12) + IIf(ccddp.SelectedIndex = 1, 12, 0))
                                         myDate = New DateTime(thistime.Year, thistime.Month, thistime.Day, myInt, CInt(ctrlddp.txtBox.Text.Substring(3, 2)), thistime.Second)
                                         DateWithHours = myDate
-                                    ElseIf foordate = "HHMM24" Then
+                                    ElseIf dateFormat = "HHMM24" Then
                                         ' Only the hour and minute come from the text. The
                                         ' date and the seconds are kept from thistime.
                                         myDate = New DateTime(thistime.Year, thistime.Month, thistime.Day, _
@@ -302,9 +299,9 @@ Partial Public Class DataGridCommands
                                                  CInt(ctrlddp.txtBox.Text.Substring(3, 2)), _
                                                  thistime.Second)
                                         DateWithHours = myDate
-                                    ElseIf foordate = "HHMMSS12" Then
-                                        Dim ccddp As Object = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(1)
-                                        Dim myInt As Integer = CInt((CInt(ctrlddp.txtBox.Text.Substring(0, 2)) Mod 12) + IIf(CType(ccddp.SelectedIndex, Object) = "1", 12, 0))
+                                    ElseIf dateFormat = "HHMMSS12" Then
+                                        Dim ccddp As Object = grid.Items(rowIndex).Cells(colIndex).Controls(1)
+                                        Dim myInt As Integer = CInt((CInt(ctrlddp.txtBox.Text.Substring(0, 2)) Mod 12) + IIf(ccddp.SelectedIndex = 1, 12, 0))
                                         ' The seconds are read from index 6 to the end, so
                                         ' "03:15:42" gives 42.
                                         myDate = New DateTime(thistime.Year, thistime.Month, thistime.Day, _
@@ -313,7 +310,7 @@ Partial Public Class DataGridCommands
                                                  CInt(ctrlddp.txtBox.Text.Substring(6)))
 
                                         DateWithHours = myDate
-                                    ElseIf foordate = "HHMMSS24" Then
+                                    ElseIf dateFormat = "HHMMSS24" Then
 
                                         myDate = New DateTime(thistime.Year, thistime.Month, thistime.Day, _
                                                              CInt(ctrlddp.txtBox.Text.Substring(0, 2)), _
@@ -337,7 +334,7 @@ Partial Public Class DataGridCommands
                         Try
                             ' The combo box value is read from the cell's second control, not
                             ' its first.
-                            ctrlddl = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(1)
+                            ctrlddl = grid.Items(rowIndex).Cells(colIndex).Controls(1)
                             If ctrlddl.Text = String.Empty Then
                                 SourceTable.Rows(rowIndex).Item(ds.Tables(colIndex).Rows(0)("DataField")) = Convert.DBNull
                             Else
@@ -348,7 +345,7 @@ Partial Public Class DataGridCommands
                     ElseIf (InStr(ds.Tables(colIndex).TableName, "CHECKBOX" & GetLon(csrt, True).Text) > 0) Then
                         Dim ctrlcheck As Object
                         Try
-                            ctrlcheck = CType(grid.Items(rowIndex), TableRow).Cells(colIndex).Controls(0)
+                            ctrlcheck = grid.Items(rowIndex).Cells(colIndex).Controls(0)
                             ' A check box always stores a Boolean and never DBNull, so an
                             ' unchecked box writes False.
                             SourceTable.Rows(rowIndex).Item(ds.Tables(colIndex).Rows(0)("DataField")) = CType(ctrlcheck, CheckBox).Checked

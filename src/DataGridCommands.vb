@@ -90,16 +90,16 @@ Partial Public Class DataGridCommands
         End Try
 
         Try
-            Dim c As New CommandService
-            Dim returnpointer As String = c.ReturnText(SourceTable, e)
+            Dim service As New CommandService
+            Dim cellId As String = service.ReturnText(SourceTable, e)
 
-            ' SourceTable is changed only when returnpointer contains this marker; otherwise the
+            ' SourceTable is changed only when cellId contains this marker; otherwise the
             ' row is left untouched.
-            If InStr(returnpointer, Get_Command_Data("System.DataGrid").Text) > 0 Then
-                returnpointer = Mid(returnpointer, InStr(returnpointer, Get_Command_Data("System.Data.DataSet").Text) + 5)
+            If InStr(cellId, Get_Command_Data("System.DataGrid").Text) > 0 Then
+                cellId = Mid(cellId, InStr(cellId, Get_Command_Data("System.Data.DataSet").Text) + 5)
                 ' This number minus 2 is used as the index into SourceTable.Rows. If it is out of
                 ' range, each cell's own Try swallows the error and no field is written.
-                Dim rowcount As Integer = CType((Mid(returnpointer, 1, (InStr(returnpointer, Get_Command_Data("System.Data.DataTable").Text) - 1))), Integer) - 2
+                Dim rowIndex As Integer = CType((Mid(cellId, 1, (InStr(cellId, Get_Command_Data("System.Data.DataTable").Text) - 1))), Integer) - 2
                 Dim myds As DataSet = Get_Command_Data()
                 Dim ctl As Object
                 Dim i As Integer
@@ -107,17 +107,17 @@ Partial Public Class DataGridCommands
                 ' there are more cells than tables, the outer Try ends the loop and AcceptChanges
                 ' is skipped.
                 For i = 0 To e.Item.Cells.Count - 1
-                    Dim astr As String = myds.Tables(i).TableName
+                    Dim tableName As String = myds.Tables(i).TableName
                     ' The table name carries the column type plus the grid id, and InStr only
                     ' needs it to appear somewhere in the name.
-                    If (InStr(astr, "TEXTBOX" & Get_Command_Data(txtid, True).Text) > 0) Then
+                    If (InStr(tableName, "TEXTBOX" & Get_Command_Data(txtid, True).Text) > 0) Then
                         Try
                             ctl = e.Item.Cells(i).Controls(0)
                             ' An empty cell is stored as DBNull rather than as an empty string.
                             If ctl.Text = String.Empty Then
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
                             Else
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.Text
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.Text
                             End If
                         Catch
                         End Try
@@ -128,9 +128,9 @@ Partial Public Class DataGridCommands
                             ' late-bound through Object, so a control without that member throws
                             ' and the field keeps its old value.
                             If ctl.txtBox.Text = String.Empty Then
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
                             Else
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.txtBox.Text
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.txtBox.Text
                             End If
                         Catch
                         End Try
@@ -141,39 +141,39 @@ Partial Public Class DataGridCommands
                             ' the field unchanged. The stored value is the item's Value, not its
                             ' displayed Text.
                             If ctl.SelectedItem.Text = String.Empty Then
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
                             Else
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.SelectedItem.Value
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.SelectedItem.Value
                             End If
                         Catch
                         End Try
                     ElseIf (InStr(myds.Tables(i).TableName, "DATEPICKER" & Get_Command_Data(txtid, True).Text) > 0) Then
                         Try
-                            Dim format01 As String
+                            Dim dateFormat As String
                             Dim mydate2 As DateTime
                             ctl = e.Item.Cells(i).Controls(0)
                             If ctl.txtBox.Text = String.Empty Then
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
                             Else
                                 Dim oldate As DateTime
                                 Try
                                     ' The previous value supplies the hour, minute and second, so
                                     ' editing only the date keeps the stored time. If the old
                                     ' value is null or not convertible, Now is used instead.
-                                    oldate = Convert.ToDateTime(SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")))
+                                    oldate = Convert.ToDateTime(SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")))
                                 Catch et As Exception
                                     oldate = Now
                                 End Try
                                 Try
                                     ' The "tag" attribute holds a two-digit pivot offset in its
                                     ' first two characters and the format name after them.
-                                    format01 = (ctl.Attributes.Item("tag").ToString).Substring(2)
-                                    If format01 = "MMDDYYYY" Then
+                                    dateFormat = (ctl.Attributes.Item("tag").ToString).Substring(2)
+                                    If dateFormat = "MMDDYYYY" Then
                                         ' The fixed positions expect MM, a one-character
                                         ' separator, DD, another separator, then the year from
                                         ' index 6 to the end.
                                         mydate2 = New DateTime(ctl.txtBox.Text.Substring(6), ctl.txtBox.Text.Substring(0, 2), ctl.txtBox.Text.Substring(3, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "MMDDYY" Then
+                                    ElseIf dateFormat = "MMDDYY" Then
                                         Dim myyear As Integer
                                         ' A two-digit year above (current year mod 100 + pivot
                                         ' offset) is placed in the 1900s, otherwise in the 2000s.
@@ -181,13 +181,13 @@ Partial Public Class DataGridCommands
                                         ' gives 35 + 2000 and "45" gives 45 + 1900.
                                         myyear = CType(ctl.txtBox.Text.Substring(6, 2), Integer) + CType((IIf(CType(ctl.txtBox.Text.Substring(6, 2), Integer) > Now.Year Mod 100 + CType((ctl.Attributes.Item("tag").ToString.Substring(0, 2)), Integer), 1900, 2000)), Integer)
                                         mydate2 = New DateTime(myyear, ctl.txtBox.Text.Substring(0, 2), ctl.txtBox.Text.Substring(3, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "DDMMYYYY" Then
+                                    ElseIf dateFormat = "DDMMYYYY" Then
                                         mydate2 = New DateTime(ctl.txtBox.Text.Substring(6), ctl.txtBox.Text.Substring(3, 2), ctl.txtBox.Text.Substring(0, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "DDMMYY" Then
+                                    ElseIf dateFormat = "DDMMYY" Then
                                         Dim myyear As Integer
                                         myyear = CType(ctl.txtBox.Text.Substring(6, 2), Integer) + CType(IIf(CType(ctl.txtBox.Text.Substring(6, 2), Integer) > Now.Year Mod 100 + CType(ctl.Attributes.Item("tag").ToString.Substring(0, 2), Integer), 1900, 2000), Integer)
                                         mydate2 = New DateTime(myyear, ctl.txtBox.Text.Substring(3, 2), ctl.txtBox.Text.Substring(0, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "YYYYMMDD" Then
+                                    ElseIf dateFormat = "YYYYMMDD" Then
                                         ' The positions expect a four-digit year, a separator, MM,
                                         ' a separator, then DD.
                                         mydate2 = New DateTime(ctl.txtBox.Text.Substring(0, 4), ctl.txtBox.Text.Substring(5, 2), ctl.txtBox.Text.Substring(8, 2), oldate.Hour, oldate.Minute, oldate.Second)
@@ -197,45 +197,45 @@ Partial Public Class DataGridCommands
                                     ' value, or Now if there was none.
                                     mydate2 = oldate
                                 End Try
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = mydate2
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = mydate2
 
                             End If
                         Catch
                         End Try
                     ElseIf (InStr(myds.Tables(i).TableName, "DATETIME" & Get_Command_Data(txtid, True).Text) > 0) Then
                         Try
-                            Dim format01 As String
+                            Dim dateFormat As String
                             Dim mydate2 As DateTime
                             ctl = e.Item.Cells(i).Controls(0)
                             If ctl.txtBox.Text = String.Empty Then
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
                             Else
 
                                 Dim oldate As DateTime
                                 Try
                                     ' Same as the date-only cell: the old value supplies whichever
                                     ' parts the format does not cover.
-                                    oldate = Convert.ToDateTime(SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")))
+                                    oldate = Convert.ToDateTime(SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")))
                                 Catch et As Exception
                                     oldate = Now
                                 End Try
                                 Try
-                                    format01 = (ctl.Attributes.Item("tag").ToString).Substring(2)
-                                    If format01 = "MMDDYYYY" Then
+                                    dateFormat = (ctl.Attributes.Item("tag").ToString).Substring(2)
+                                    If dateFormat = "MMDDYYYY" Then
                                         mydate2 = New DateTime(ctl.txtBox.Text.Substring(6), ctl.txtBox.Text.Substring(0, 2), ctl.txtBox.Text.Substring(3, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "MMDDYY" Then
+                                    ElseIf dateFormat = "MMDDYY" Then
                                         Dim myyear As Integer
                                         myyear = CType(ctl.txtBox.Text.Substring(6, 2), Integer) + CType((IIf(CType(ctl.txtBox.Text.Substring(6, 2), Integer) > Now.Year Mod 100 + CType((ctl.Attributes.Item("tag").ToString.Substring(0, 2)), Integer), 1900, 2000)), Integer)
                                         mydate2 = New DateTime(myyear, ctl.txtBox.Text.Substring(0, 2), ctl.txtBox.Text.Substring(3, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "DDMMYYYY" Then
+                                    ElseIf dateFormat = "DDMMYYYY" Then
                                         mydate2 = New DateTime(ctl.txtBox.Text.Substring(6), ctl.txtBox.Text.Substring(3, 2), ctl.txtBox.Text.Substring(0, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "DDMMYY" Then
+                                    ElseIf dateFormat = "DDMMYY" Then
                                         Dim myyear As Integer
                                         myyear = CType(ctl.txtBox.Text.Substring(6, 2), Integer) + CType(IIf(CType(ctl.txtBox.Text.Substring(6, 2), Integer) > Now.Year Mod 100 + CType(ctl.Attributes.Item("tag").ToString.Substring(0, 2), Integer), 1900, 2000), Integer)
                                         mydate2 = New DateTime(myyear, ctl.txtBox.Text.Substring(3, 2), ctl.txtBox.Text.Substring(0, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "YYYYMMDD" Then
+                                    ElseIf dateFormat = "YYYYMMDD" Then
                                         mydate2 = New DateTime(ctl.txtBox.Text.Substring(0, 4), ctl.txtBox.Text.Substring(5, 2), ctl.txtBox.Text.Substring(8, 2), oldate.Hour, oldate.Minute, oldate.Second)
-                                    ElseIf format01 = "HHMM12" Then
+                                    ElseIf dateFormat = "HHMM12" Then
                                         Dim ctl1 As Object = e.Item.Cells(i).Controls(1)
                                         ' The hour is taken mod 12 so that "12" becomes 0. Then 12
                                         ' is added when the second control in the cell has
@@ -243,22 +243,22 @@ Partial Public Class DataGridCommands
                                         ' hour 0, and "03" with index 1 gives hour 15. The date
                                         ' part always comes from the old value.
                                         mydate2 = New DateTime(oldate.Year, oldate.Month, oldate.Day, CType(ctl.txtBox.Text.Substring(0, 2), Integer) Mod 12 + IIf(ctl1.SelectedIndex = 1, 12, 0), ctl.txtBox.Text.Substring(3, 2), oldate.Second)
-                                    ElseIf format01 = "HHMM24" Then
+                                    ElseIf dateFormat = "HHMM24" Then
                                         ' In 24-hour formats the text hour is used as-is, and an
                                         ' hour of 24 or more throws, which keeps the old value.
                                         mydate2 = New DateTime(oldate.Year, oldate.Month, oldate.Day, ctl.txtBox.Text.Substring(0, 2), ctl.txtBox.Text.Substring(3, 2), oldate.Second)
-                                    ElseIf format01 = "HHMMSS12" Then
+                                    ElseIf dateFormat = "HHMMSS12" Then
                                         Dim ctl1 As Object = e.Item.Cells(i).Controls(1)
                                         ' Seconds are read from index 6 to the end, so the text
                                         ' must be HH, separator, MM, separator, SS.
                                         mydate2 = New DateTime(oldate.Year, oldate.Month, oldate.Day, CType(ctl.txtBox.Text.Substring(0, 2), Integer) Mod 12 + IIf(ctl1.SelectedIndex = 1, 12, 0), ctl.txtBox.Text.Substring(3, 2), ctl.txtBox.Text.Substring(6))
-                                    ElseIf format01 = "HHMMSS24" Then
+                                    ElseIf dateFormat = "HHMMSS24" Then
                                         mydate2 = New DateTime(oldate.Year, oldate.Month, oldate.Day, ctl.txtBox.Text.Substring(0, 2), ctl.txtBox.Text.Substring(3, 2), ctl.txtBox.Text.Substring(6))
                                     End If
                                 Catch ex As Exception
                                     mydate2 = oldate
                                 End Try
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = mydate2
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = mydate2
                             End If
                         Catch
                         End Try
@@ -267,9 +267,9 @@ Partial Public Class DataGridCommands
                             ctl = e.Item.Cells(i).Controls(0)
                             ' The combo stores its typed text, not a list item's value.
                             If ctl.txtBox.Text = String.Empty Then
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = DBNull.Value
                             Else
-                                SourceTable.Rows(rowcount).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.txtBox.Text
+                                SourceTable.Rows(rowIndex).Item(myds.Tables(i).Rows(0)("DataField")) = ctl.txtBox.Text
                             End If
                         Catch
                         End Try
